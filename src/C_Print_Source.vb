@@ -56,7 +56,6 @@ Public Class C_Print_Source
         ' The source box itself becomes _rtb, so Richtext_Box and ControlFont refer to the
         ' caller's control.
         _rtb = inRichtextbox
-        _rtb.Font = inRichtextbox.Font
         _sourceType = SrcType.Richtextbox
     End Sub
 
@@ -196,7 +195,7 @@ Public Class C_Print_Source
     Private Function ExtendedListboxText() As String
         Dim sbReturnval As New System.Text.StringBuilder("")
         With sbReturnval
-            For x As Integer = 0 To _el.VisibleCount()
+            For x As Integer = 0 To _el.VisibleCount() - 1
                 .Append(_el.Text(x))
                 .Append(vbCrLf)
             Next

@@ -443,25 +443,25 @@ Public Class Print_Window
 			.HideSelection = _hideSelection
 			.DetectUrls = False
 
-			' Type1 and any unknown type show an empty box. Type4 keeps the box's own font and
+			' None and any unknown type show an empty box. Richtextbox keeps the box's own font and
 			' turns link detection on. The other types apply the source font before loading the
 			' RTF.
 			Select Case _printSource.SourceType
-				Case C_Print_Source.SrcType.Type1
+				Case C_Print_Source.SrcType.None
 					.Text = ""
-				Case C_Print_Source.SrcType.Type4
+				Case C_Print_Source.SrcType.Richtextbox
 					.DetectUrls = True
 					.Rtf = _printSource.Text.Rtf
-				Case C_Print_Source.SrcType.Type2
+				Case C_Print_Source.SrcType.ExtendedListbox
 					.Font = _printSource.ControlFont
 					.Rtf = _printSource.Text.Rtf
-				Case C_Print_Source.SrcType.Type3
+				Case C_Print_Source.SrcType.Treeview
 					.Font = _printSource.ControlFont
 					.Rtf = _printSource.Text.Rtf
-				Case C_Print_Source.SrcType.Type5
+				Case C_Print_Source.SrcType.Textbox
 					.Font = _printSource.ControlFont
 					.Rtf = _printSource.Text.Rtf
-				Case C_Print_Source.SrcType.Type6
+				Case C_Print_Source.SrcType.Listbox
 					.Font = _printSource.ControlFont
 					.Rtf = _printSource.Text.Rtf
 				Case Else
