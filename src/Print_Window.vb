@@ -128,6 +128,8 @@ Public Class Print_Window
 
 	Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
 		If _printDialog.ShowDialog() = DialogResult.OK Then
+			' Mono's preview leaves its own controller on the document; print through the standard one.
+			_printDocument.PrintController = New System.Drawing.Printing.StandardPrintController
 			_printDocument.Print()
 		End If
 

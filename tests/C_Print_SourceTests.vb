@@ -57,7 +57,9 @@ Public Class C_Print_SourceTests
     <InlineData(0)>
     <InlineData(13)>
     Public Sub TreeviewIndentOutsideOneToTwelveGivesFour(ByVal indent As Integer)
-        Assert.Equal(New String() {"A", "    A1", "        A1a", "B"}, Tree(indent, False).Text.Lines)
+        Dim source As C_Print_Source = Tree(2, False)
+        source.TreeviewIndent = indent
+        Assert.Equal(New String() {"A", "    A1", "        A1a", "B"}, source.Text.Lines)
     End Sub
 
     <Fact>
