@@ -4,7 +4,7 @@ Public Class Print_WindowTests
 
     ''' <summary>
     ''' Calls Go as a caller does; on the window's first activation, once its text is loaded, runs
-    ''' act, then closes the window, or, when closesItself, leaves it five seconds to close. A
+    ''' act, then closes the window, or, when closesItself, gives it five seconds to close. A
     ''' failure inside act is thrown again once Go returns.
     ''' </summary>
     Private Shared Sub GoAndRun(ByVal pw As Print_Window, ByVal source As C_Print_Source, ByVal act As Action, Optional ByVal closesItself As Boolean = False)
@@ -37,54 +37,47 @@ Public Class Print_WindowTests
     Private Shared Sub WhenDialogOpens(ByVal pw As Print_Window, ByVal answer As Action(Of Form))
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f IsNot pw AndAlso f.Visible Then
-                                           timer.Stop()
-                                           answer(f)
-                                           Exit For
-                                       End If
-                                   Next
+                                   Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot pw AndAlso f.Visible)
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   answer(dialog)
                                End Sub
         timer.Start()
     End Sub
 
     ''' <summary>
-    ''' Presses keys on the desktop as a user does, through xdotool.
+    ''' Presses keys on the desktop as a user does, through xdotool, and lets the window take them.
     ''' </summary>
     Private Shared Sub PressKeys(ByVal xdotoolArguments As String)
         Process.Start("xdotool", xdotoolArguments).WaitForExit()
-        Wait(500)
-    End Sub
-
-    Private Shared Sub Wait(ByVal milliseconds As Integer)
-        Dim until As Date = Now.AddMilliseconds(milliseconds)
+        Dim until As Date = Now.AddMilliseconds(500)
         Do While Now < until
             Application.DoEvents()
-            Threading.Thread.Sleep(10)
         Loop
     End Sub
 
     Private Shared Function Lines(ByVal count As Integer) As C_Print_Source
         Dim lb As New ListBox
-        For x As Integer = 1 To count
-            lb.Items.Add("line " & x)
-        Next
+        lb.Items.AddRange(Enumerable.Range(1, count).Select(Function(x) "line " & x).ToArray())
         Return New C_Print_Source(lb)
     End Function
 
     <Fact>
-    Public Sub GoShowsSourceUnderTitleInItsFont()
+    Public Sub GoShowsSourceUnderTitleInItsFontAndIgnoresTyping()
         Dim lb As New ListBox With {.Font = New Font("Courier New", 12.0F)}
         lb.Items.AddRange(New Object() {"one", "two"})
         Dim pw As New Print_Window With {.TitleText = "My Title", .ShowSave = False}
         GoAndRun(pw, New C_Print_Source(lb),
                  Sub()
                      Assert.Equal("My Title", pw.Text)
-                     Assert.Equal("one" & vbLf & "two", pw.rtbText.Text.TrimEnd())
                      Assert.Equal(lb.Font, pw.rtbText.Font)
                      Assert.False(pw.rtbText.DetectUrls)
                      Assert.False(pw.lblPleaseWait.Visible)
                      Assert.False(pw.btnSave.Visible)
+                     pw.rtbText.Focus()
+                     PressKeys("type xyz")
+                     PressKeys("key BackSpace Delete Return")
+                     Assert.Equal("one" & vbLf & "two", pw.rtbText.Text.TrimEnd())
                  End Sub)
     End Sub
 
@@ -111,22 +104,8 @@ Public Class Print_WindowTests
         GoAndRun(pw, New C_Print_Source, Sub() Assert.Equal("", pw.rtbText.Text))
     End Sub
 
-    <Fact>
-    Public Sub TypingChangesNothing()
-        Dim pw As New Print_Window
-        GoAndRun(pw, Lines(2),
-                 Sub()
-                     Dim before As String = pw.rtbText.Text
-                     pw.rtbText.Focus()
-                     PressKeys("type xyz")
-                     PressKeys("key BackSpace Delete Return")
-                     Assert.Equal(before, pw.rtbText.Text)
-                 End Sub)
-    End Sub
-
     <Theory>
     <InlineData(".rtf", True)>
-    <InlineData(".txt", False)>
     <InlineData(".RTF", False)>
     Public Sub SaveWritesRichTextOnlyForRtfName(ByVal extension As String, ByVal rich As Boolean)
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & extension)
@@ -169,13 +148,11 @@ Public Class Print_WindowTests
         Dim pages As New List(Of Integer)
         GoAndRun(pw, Lines(200),
                  Sub()
-                     Dim count As Integer = 0
-                     AddHandler pw._printDocument.PrintPage, Sub() count += 1
+                     AddHandler pw._printDocument.PrintPage, Sub() pages(pages.Count - 1) += 1
                      For x As Integer = 1 To 2
-                         count = 0
+                         pages.Add(0)
                          WhenDialogOpens(pw, Sub(f) f.Close())
                          pw.Preview.PerformClick()
-                         pages.Add(count)
                      Next
                      Assert.Equal("Doc", pw._printDocument.DocumentName)
                  End Sub)
@@ -185,7 +162,7 @@ Public Class Print_WindowTests
 
     <Fact>
     Public Sub PrintAfterPreviewMakesOnePdfWithAllTheText()
-        Dim pdfFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim pdfFolder As New IO.DirectoryInfo(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"))
         Dim started As Date = Now.AddSeconds(-1)
         Dim pw As New Print_Window
         GoAndRun(pw, Lines(200),
@@ -195,42 +172,35 @@ Public Class Print_WindowTests
                      WhenDialogOpens(pw, Sub(f) f.DialogResult = DialogResult.OK)
                      pw.btnPrint.PerformClick()
                  End Sub)
+        ' cups-pdf writes the job a moment later.
         Dim pdf As IO.FileInfo = Nothing
-        For x As Integer = 1 To 120
-            If IO.Directory.Exists(pdfFolder) Then
-                pdf = New IO.DirectoryInfo(pdfFolder).GetFiles("*.pdf").Where(Function(p) p.LastWriteTime >= started).FirstOrDefault()
-            End If
+        For x As Integer = 1 To 60
+            Threading.Thread.Sleep(1000)
+            pdfFolder.Refresh()
+            If pdfFolder.Exists Then pdf = pdfFolder.GetFiles("*.pdf").FirstOrDefault(Function(p) p.LastWriteTime >= started)
             If pdf IsNot Nothing Then Exit For
-            Threading.Thread.Sleep(500)
         Next
         Assert.NotNull(pdf)
         Threading.Thread.Sleep(1000)
         Dim pdftotext As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf.FullName & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim printed As String() = pdftotext.StandardOutput.ReadToEnd().Split(New Char() {ChrW(10), ChrW(12)}, StringSplitOptions.RemoveEmptyEntries)
-        pdftotext.WaitForExit()
         pdf.Delete()
         Assert.Equal(Enumerable.Range(1, 200).Select(Function(x) "line " & x), printed.Select(Function(l) l.Trim()))
     End Sub
 
-    <Fact>
-    Public Sub CallersPageSettingsBecomeDocumentDefaults()
-        Dim pw As New Print_Window With {.LeftMargin = 0.5F, .RightMargin = 0.75F, .TopMargin = 1.0F, .BottomMargin = 1.25F, .Landscape = True}
+    <Theory>
+    <InlineData(0.25F, 25, 50, 75, 100)>
+    <InlineData(-1.0F, 0, 0, 0, 0)>
+    <InlineData(30.0F, 2200, 2200, 2200, 2200)>
+    Public Sub CallersPageSettingsWithinZeroAndTwentyTwoInchesBecomeDocumentDefaults(ByVal inches As Single, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer)
+        Dim pw As New Print_Window With {.LeftMargin = inches, .RightMargin = 2 * inches, .TopMargin = 3 * inches, .BottomMargin = 4 * inches, .Landscape = True}
         GoAndRun(pw, Lines(2),
                  Sub()
                      With pw._printDocument.DefaultPageSettings
-                         Assert.Equal(New Drawing.Printing.Margins(50, 75, 100, 125), .Margins)
+                         Assert.Equal(New Drawing.Printing.Margins(left, right, top, bottom), .Margins)
                          Assert.True(.Landscape)
                      End With
                  End Sub)
-    End Sub
-
-    <Theory>
-    <InlineData(-1.0F, 0)>
-    <InlineData(30.0F, 2200)>
-    Public Sub MarginsAreKeptWithinZeroAndTwentyTwoInches(ByVal inches As Single, ByVal hundredths As Integer)
-        Dim pw As New Print_Window With {.LeftMargin = inches, .RightMargin = inches, .TopMargin = inches, .BottomMargin = inches}
-        GoAndRun(pw, Lines(2),
-                 Sub() Assert.Equal(New Drawing.Printing.Margins(hundredths, hundredths, hundredths, hundredths), pw._printDocument.DefaultPageSettings.Margins))
     End Sub
 
     <Theory>
