@@ -10,6 +10,16 @@ Public Class C_Print_SourceTests
         Return source
     End Function
 
+    ''' <summary>
+    ''' A rich text box holding "plain bold", its last word in bold.
+    ''' </summary>
+    Friend Shared Function PlainBold() As RichTextBox
+        Dim rtb As New RichTextBox With {.Text = "plain bold"}
+        rtb.Select(6, 4)
+        rtb.SelectionFont = New Font(rtb.Font, FontStyle.Bold)
+        Return rtb
+    End Function
+
     <Fact>
     Public Sub ListboxGivesItsItemsOneALine()
         Dim lb As New ListBox
@@ -30,11 +40,7 @@ Public Class C_Print_SourceTests
 
     <Fact>
     Public Sub RichtextboxKeepsFormattingAfterHeader()
-        Dim rtb As New RichTextBox With {.Text = "plain bold"}
-        rtb.Select(6, 4)
-        rtb.SelectionFont = New Font(rtb.Font, FontStyle.Bold)
-        Dim source As New C_Print_Source(rtb) With {.HeaderText = "Head"}
-        Dim result As RichTextBox = source.Text
+        Dim result As RichTextBox = New C_Print_Source(PlainBold()) With {.HeaderText = "Head"}.Text
         Assert.Equal(New String() {"Head", "plain bold"}, result.Lines)
         result.Select(result.Text.IndexOf("plain"), 5)
         Assert.False(result.SelectionFont.Bold)

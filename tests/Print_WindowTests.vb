@@ -83,11 +83,8 @@ Public Class Print_WindowTests
 
     <Fact>
     Public Sub RichtextSourceKeepsItsFontsAndDetectsUrls()
-        Dim rtb As New RichTextBox With {.Text = "plain bold"}
-        rtb.Select(6, 4)
-        rtb.SelectionFont = New Font(rtb.Font, FontStyle.Bold)
         Dim pw As New Print_Window
-        GoAndRun(pw, New C_Print_Source(rtb),
+        GoAndRun(pw, New C_Print_Source(C_Print_SourceTests.PlainBold()),
                  Sub()
                      Assert.True(pw.rtbText.DetectUrls)
                      pw.rtbText.Select(0, 5)
