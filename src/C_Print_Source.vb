@@ -180,6 +180,7 @@ Public Class C_Print_Source
 
 #Region "Private Methods"
     Private Function AddHeaderText(ByVal rtbText As RichTextBox) As RichTextBox
+        _headerLength = 0
         With rtbText
             If _headerText.Length > 0 Then
                 .AppendText(_headerText)

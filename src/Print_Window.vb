@@ -91,7 +91,7 @@ Public Class Print_Window
 					rtbText.SaveFile(.FileName, RichTextBoxStreamType.PlainText)
 				End If
 
-				_lastSavePath = .FileName
+				_lastSavePath = System.IO.Path.GetDirectoryName(.FileName)
 			End If
 		End With
 
@@ -128,6 +128,7 @@ Public Class Print_Window
 
 	Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
 		If _printDialog.ShowDialog() = DialogResult.OK Then
+			_printDocument.DocumentName = _documentName
 			' Mono's preview leaves its own controller on the document; print through the standard one.
 			_printDocument.PrintController = New System.Drawing.Printing.StandardPrintController
 			_printDocument.Print()
