@@ -226,7 +226,7 @@ Public Class C_Print_Source
         rtbOut.Font = _rtb.Font
         rtbOut.Text = ""
         If _tv.Nodes.Count <= 0 Then Return rtbOut
-        Dim tnRoot As New TreeNode
+        Dim tnRoot As TreeNode
         tnRoot = _tv.Nodes(0)
         Dim tnStarting As Boolean = False
         Dim nodeLevel As Integer = 0
