@@ -226,18 +226,18 @@ Public Class C_Print_Source
         rtbOut.Font = _rtb.Font
         rtbOut.Text = ""
         If _tv.Nodes.Count <= 0 Then Return rtbOut
-        Dim tnRoot As TreeNode
-        tnRoot = _tv.Nodes(0)
-        Dim tnStarting As Boolean = False
+        Dim tnCurrent As TreeNode
+        tnCurrent = _tv.Nodes(0)
+        Dim tnWritten As Boolean = False
         Dim nodeLevel As Integer = 0
         Dim propoagate As String
         Dim first As Boolean = True
         Dim didCatch As Boolean = False
-        ' Iterative depth-first walk. tnStarting is True once the current node's line is written.
+        ' Iterative depth-first walk. tnWritten is True once tnCurrent's line is written.
         ' didCatch is True right after climbing back to a parent, so its children, already
         ' written, are not entered again.
         Do
-            If Not tnStarting Then
+            If Not tnWritten Then
                 If nodeLevel > 0 Then
                     ' Indent is _treeviewIndent spaces per level. For example, indent 4 at level 2
                     ' gives 8 spaces.
@@ -249,28 +249,28 @@ Public Class C_Print_Source
                         If first Then first = False Else rtbOut.AppendText(vbCrLf)
                     End If
                 End If
-                rtbOut.AppendText(tnRoot.Text)
+                rtbOut.AppendText(tnCurrent.Text)
                 rtbOut.AppendText(vbCrLf)
-                tnStarting = True
+                tnWritten = True
             End If
-            If tnRoot.GetNodeCount(False) > 0 AndAlso Not didCatch Then
-                tnRoot = tnRoot.Nodes(0)
+            If tnCurrent.GetNodeCount(False) > 0 AndAlso Not didCatch Then
+                tnCurrent = tnCurrent.Nodes(0)
                 nodeLevel += 1
-                tnStarting = False
+                tnWritten = False
             Else
                 didCatch = False
                 Try
                     ' NextNode is Nothing after the last sibling, so reading .Text throws. The
                     ' Catch treats that as the end of this sibling list.
-                    propoagate = tnRoot.NextNode.Text
-                    tnRoot = tnRoot.NextNode
-                    tnStarting = False
+                    propoagate = tnCurrent.NextNode.Text
+                    tnCurrent = tnCurrent.NextNode
+                    tnWritten = False
                 Catch ex As System.Exception
                     ' No sibling left at root level means the whole tree has been written.
                     If nodeLevel <= 0 Then Exit Do
-                    tnRoot = tnRoot.Parent
+                    tnCurrent = tnCurrent.Parent
                     nodeLevel -= 1
-                    tnStarting = True
+                    tnWritten = True
                     didCatch = True
                 End Try
             End If
@@ -278,7 +278,7 @@ Public Class C_Print_Source
         ' Drops the CrLf after the last node. The empty-tree return above means at least one line
         ' was written.
         rtbOut.Text = rtbOut.Text.Substring(0, rtbOut.TextLength - vbCrLf.Length)
-        tnRoot = Nothing
+        tnCurrent = Nothing
         Return rtbOut
     End Function
 #End Region  '/Private Methods
